@@ -1,6 +1,7 @@
 ' Plain stand-in for the Orbiter space flight simulator with its OUIPC module, a host program that
 ' is not rebuilt here. It reads a scenario file, holds the simulation still at the scenario's MJD
 ' and answers the OUIPC queries of OrbiterTLE, one line each, on 127.0.0.1.
+Imports System.Globalization
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
