@@ -128,7 +128,7 @@ Partial Class Form1
         'SaveFileDialog1
         '
         Me.SaveFileDialog1.FileName = "orbiter.txt"
-        Me.SaveFileDialog1.Filter = "TLE files (*.txt,*.tle)|*.txt,*.tle|All files (*.*)|*.*"
+        Me.SaveFileDialog1.Filter = "TLE files (*.txt,*.tle)|*.txt;*.tle|All files (*.*)|*.*"
         '
         'TextBox2
         '

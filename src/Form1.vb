@@ -9,10 +9,6 @@ Public Class Form1
         Dim connected As Boolean
         connected = OUIPC.Connect(TextBox1.Text)
         If connected Then
-            ' GetVessels and GetElements run on worker threads and write to controls directly, so
-            ' the cross-thread check must be off or those writes throw InvalidOperationException
-            ' under the debugger.
-            Control.CheckForIllegalCrossThreadCalls = False
             sender.Text = "Connected"
             sender.Enabled = False
             TextBox1.Enabled = False
@@ -33,9 +29,11 @@ Public Class Form1
             Button3.Enabled = False
             Button2.Enabled = False
 
-            ' Runs off the UI thread. The worker re-enables the buttons when it finishes, even
-            ' after an error.
+            ' Runs off the UI thread and reaches the controls through Invoke. The worker re-enables
+            ' the buttons when it finishes, even after an error. Numbers are read and written in the
+            ' invariant culture, as Orbiter sends them and TLEs hold them.
             Dim objThread As New Thread(AddressOf GetVessels)
+            objThread.CurrentCulture = CultureInfo.InvariantCulture
             objThread.Start()
         Else
             MsgBox("Not Connected!")
@@ -77,6 +75,7 @@ Public Class Form1
             Button2.Enabled = False
 
             Dim objThread As New Thread(AddressOf GetElements)
+            objThread.CurrentCulture = CultureInfo.InvariantCulture
             objThread.Start()
         Else
             MsgBox("Not Connected!")
@@ -157,6 +156,18 @@ Public Class Form1
         Return Val
     End Function
 
+    ''' <summary>
+    ''' The TLE line checksum: the sum of the digits, counting each minus sign as 1, modulo 10.
+    ''' </summary>
+    Public Function Checksum(ByVal Line As String) As Integer
+        Dim Sum As Integer = 0
+        For Each Ch As Char In Line
+            If Char.IsDigit(Ch) Then Sum = Sum + Val(Ch)
+            If Ch = "-" Then Sum = Sum + 1
+        Next
+        Return Sum Mod 10
+    End Function
+
     Public Sub GetVessels()
         Try
             Dim Count As Integer
@@ -164,11 +175,11 @@ Public Class Form1
             Dim VesselName As String
             Dim VesselEle() As String
             Dim simMJD As String
-            CheckedListBox1.Items.Clear()
+            Invoke(New MethodInvoker(Sub() CheckedListBox1.Items.Clear()))
             VesselCount = OUIPC.QuerySingle("oapi.GetVesselCount")
             For Count = 0 To VesselCount - 1
                 'update progress bar
-                ProgressBar1.Value = Count / VesselCount * 100
+                Invoke(New MethodInvoker(Sub() ProgressBar1.Value = Count / VesselCount * 100))
                 'get vessel name
                 VesselName = OUIPC.QuerySingle("oapi.Vessel(" & Count & ").GetName")
                 ' The name is spliced into a dotted, parenthesised query path, so names containing
@@ -182,25 +193,29 @@ Public Class Form1
                         VesselEle = OUIPC.QuerySingle("oapi.Vessel(" & VesselName & ").GetElements2.Earth." & simMJD & ".1").Split(",")
                         '86400 seconds in a day / Orbital Period
                         If 86400 / VesselEle(18) >= 0 And 86400 / VesselEle(18) <= 17 Then
-                            CheckedListBox1.Items.Add(VesselName)
+                            Invoke(New MethodInvoker(Sub() CheckedListBox1.Items.Add(VesselName)))
                         End If
                     End If
                 End If
             Next
-            For Count = 0 To CheckedListBox1.Items.Count - 1
-                CheckedListBox1.SetItemChecked(Count, True)
-            Next
+            Invoke(New MethodInvoker(Sub()
+                                         For Count = 0 To CheckedListBox1.Items.Count - 1
+                                             CheckedListBox1.SetItemChecked(Count, True)
+                                         Next
+                                     End Sub))
             ' Runs on this same worker thread, so refreshing the list also rebuilds the element
             ' text for every vessel it just checked.
             GetElements()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
-        ProgressBar1.Value = 100
-        Button5.Enabled = True
-        Button4.Enabled = True
-        Button3.Enabled = True
-        Button2.Enabled = True
+        Invoke(New MethodInvoker(Sub()
+                                     ProgressBar1.Value = 100
+                                     Button5.Enabled = True
+                                     Button4.Enabled = True
+                                     Button3.Enabled = True
+                                     Button2.Enabled = True
+                                 End Sub))
     End Sub
 
     Public Sub GetElements()
@@ -210,40 +225,44 @@ Public Class Form1
             Dim d As Date
             Dim vesselName, OrbEle1, OrbEle2 As String
             Dim simMJD As String
-            TextBox2.Text = ""
+            Invoke(New MethodInvoker(Sub() TextBox2.Text = ""))
             ' One simulation time is read for all vessels, so every element set shares the same
             ' epoch.
             simMJD = OUIPC.QuerySingle("oapi.GetSimMJD")
-            For VesselCount = 0 To CheckedListBox1.Items.Count - 1
+            For VesselCount = 0 To Invoke(New Func(Of Integer)(Function() CheckedListBox1.Items.Count)) - 1
                 'update progress bar
-                ProgressBar1.Value = VesselCount / CheckedListBox1.Items.Count * 100
-                If CheckedListBox1.GetItemChecked(VesselCount) And Not (CheckedListBox1.Items(VesselCount).Contains(".") Or CheckedListBox1.Items(VesselCount).Contains("(") Or CheckedListBox1.Items(VesselCount).Contains(")")) Then
-                    VesselEle = OUIPC.QuerySingle("oapi.Vessel(" & CheckedListBox1.Items(VesselCount) & ").GetElements2.Earth." & simMJD & ".1").Split(",")
+                Invoke(New MethodInvoker(Sub() ProgressBar1.Value = VesselCount / CheckedListBox1.Items.Count * 100))
+                If Invoke(New Func(Of Boolean)(Function() CheckedListBox1.GetItemChecked(VesselCount) And Not (CheckedListBox1.Items(VesselCount).Contains(".") Or CheckedListBox1.Items(VesselCount).Contains("(") Or CheckedListBox1.Items(VesselCount).Contains(")")))) Then
+                    VesselEle = OUIPC.QuerySingle("oapi.Vessel(" & Invoke(New Func(Of Object)(Function() CheckedListBox1.Items(VesselCount))) & ").GetElements2.Earth." & simMJD & ".1").Split(",")
                     If 86400 / VesselEle(18) >= 0 And 86400 / VesselEle(18) <= 17 Then
                         d = MJDtoDate(VesselEle(7))
-                        vesselName = CheckedListBox1.Items(VesselCount)
+                        vesselName = Invoke(New Func(Of Object)(Function() CheckedListBox1.Items(VesselCount)))
                         While vesselName.Length < 24
                             vesselName = vesselName & " " 'pad vesselname out to 24 chars
                         End While
                         ' The catalog number and designator come from the list index, so they
                         ' shift whenever the list changes. The epoch is YYDDD plus the MJD day
                         ' fraction; for example, MJD 51544.25 gives "00001.25000000". Drag terms
-                        ' are fixed at zero.
-                        OrbEle1 = "1 " & VesselCount.ToString("00000") & "U XX" & VesselCount.ToString("000") & "A   " & (GregCal.GetYear(d) Mod 100).ToString("00") & GregCal.GetDayOfYear(d).ToString("000") & (VesselEle(7) Mod 1).ToString(".00000000") & "  .00000000  00000-0  00000-0 0   000"
-                        OrbEle2 = "2 " & VesselCount.ToString("00000") & " " & Rad2Deg(VesselEle(3)).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(4))).ToString("000.0000") & " " & CalcEcc(VesselEle(10), VesselEle(11)) & " " & Normalize(Rad2Deg(VesselEle(5) - VesselEle(4))).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(12))).ToString("000.0000") & " " & (86400 / VesselEle(18)).ToString("00.00000000") & "000000"
+                        ' are fixed at zero. Each line ends in its checksum.
+                        OrbEle1 = "1 " & VesselCount.ToString("00000") & "U XX" & VesselCount.ToString("000") & "A   " & (GregCal.GetYear(d) Mod 100).ToString("00") & GregCal.GetDayOfYear(d).ToString("000") & (VesselEle(7) Mod 1).ToString(".00000000") & "  .00000000  00000-0  00000-0 0   00"
+                        OrbEle2 = "2 " & VesselCount.ToString("00000") & " " & Rad2Deg(VesselEle(3)).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(4))).ToString("000.0000") & " " & CalcEcc(VesselEle(10), VesselEle(11)) & " " & Normalize(Rad2Deg(VesselEle(5) - VesselEle(4))).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(12))).ToString("000.0000") & " " & (86400 / VesselEle(18)).ToString("00.00000000") & "00000"
+                        OrbEle1 = OrbEle1 & Checksum(OrbEle1)
+                        OrbEle2 = OrbEle2 & Checksum(OrbEle2)
                         ' output to textbox2
-                        TextBox2.AppendText(vesselName & vbCrLf & OrbEle1 & vbCrLf & OrbEle2 & vbCrLf)
+                        Invoke(New MethodInvoker(Sub() TextBox2.AppendText(vesselName & vbCrLf & OrbEle1 & vbCrLf & OrbEle2 & vbCrLf)))
                     End If
                 End If
             Next
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
-        ProgressBar1.Value = 100
-        Button5.Enabled = True
-        Button4.Enabled = True
-        Button3.Enabled = True
-        Button2.Enabled = True
+        Invoke(New MethodInvoker(Sub()
+                                     ProgressBar1.Value = 100
+                                     Button5.Enabled = True
+                                     Button4.Enabled = True
+                                     Button3.Enabled = True
+                                     Button2.Enabled = True
+                                 End Sub))
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click

@@ -25,6 +25,9 @@ Public Class Form1Tests
             Threading.Thread.Sleep(50)
         End While
         Assert.True(Button.Enabled, "the worker did not finish")
+        ' Refresh List enables the buttons twice, after the TLEs and at its end: let the second
+        ' through before the next click.
+        Application.DoEvents()
     End Sub
 
     Private Shared Function ConnectedForm() As OrbiterTLE.Form1
@@ -43,12 +46,25 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ConnectListsAndChecksEarthVesselsWithTheirTles()
-        Dim Form As OrbiterTLE.Form1 = ConnectedForm()
+        ' A decimal comma in the user's locale changes neither the list nor the TLEs, and Refresh
+        ' List writes to the controls on the UI thread only.
+        Dim Form As OrbiterTLE.Form1
+        Dim WrittenOffThread As Boolean = False
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Form = ConnectedForm()
+            AddHandler Form.TextBox2.TextChanged, Sub() WrittenOffThread = WrittenOffThread Or Form.InvokeRequired
+            Form.Button2.PerformClick()
+            WaitFor(Form.Button2)
+        Finally
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
+        End Try
+        Assert.False(WrittenOffThread, "the worker wrote to the TLE box off the UI thread")
         Assert.Equal({"ISS", "HST", "GEO-1"}, Form.CheckedListBox1.Items.Cast(Of String)())
         Assert.Equal(3, Form.CheckedListBox1.CheckedItems.Count)
         Assert.Contains("ISS                     " & vbCrLf &
-                        "1 00000U XX000A   23056.25000000  .00000000  00000-0  00000-0 0   000" & vbCrLf &
-                        "2 00000 051.6400 247.4600 0006000 130.5000 325.0300 15.55787992000000" & vbCrLf, Form.TextBox2.Text)
+                        "1 00000U XX000A   23056.25000000  .00000000  00000-0  00000-0 0   006" & vbCrLf &
+                        "2 00000 051.6400 247.4600 0006000 130.5000 325.0300 15.55787992000007" & vbCrLf, Form.TextBox2.Text)
         Dim Lines() As String = TleLines(Form)
         Assert.Equal(9, Lines.Length)
         Assert.Equal("HST", Lines(3).Trim())
