@@ -6,9 +6,7 @@ Public Class Form1
     Private GregCal As New GregorianCalendar()
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim connected As Boolean
-        connected = OUIPC.Connect(TextBox1.Text)
-        If connected Then
+        If OUIPC.Connect(TextBox1.Text) Then
             sender.Text = "Connected"
             sender.Enabled = False
             TextBox1.Enabled = False
