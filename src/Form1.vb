@@ -88,8 +88,8 @@ Public Class Form1
     End Sub
 
     Private Function MJDtoDate(ByVal mjd_in As Double) As DateTime
-        Dim Day, Month, Year, Tage, uthour As Integer
-        Dim rjd, Secs, w, x, a, b, c, d, e, z, q As Double
+        Dim Day, Month, Year, Tage As Integer
+        Dim rjd, w, x, a, b, c, d, z, q As Double
         ' Flooring drops the time of day, so b always ends at 0 and this yields only the calendar
         ' date. GetElements adds the day fraction separately. For example, MJD 51544.75 gives 1
         ' Jan 2000.
@@ -100,7 +100,6 @@ Public Class Form1
             b = b - 1
             a = a + 1
         End If
-        uthour = b * 24
         c = a + 68569
         w = Math.Floor((4 * c) / 146097)
         x = 146097 * w
@@ -109,8 +108,7 @@ Public Class Form1
         x = Math.Floor(x)
         c = Math.Floor(c) - x
         d = 4000 * (c + 1)
-        e = 1461001
-        d = d / e
+        d = d / 1461001
         d = Math.Floor(d)
         Year = 100 * (w - 49) + d
         z = 1461 * d
