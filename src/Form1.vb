@@ -216,7 +216,7 @@ Public Class Form1
 
     Public Sub GetElements()
         Try
-            Dim VesselCount As Integer
+            Dim Count As Integer
             Dim VesselEle() As String
             Dim d As Date
             Dim vesselName, OrbEle1, OrbEle2 As String
@@ -225,14 +225,14 @@ Public Class Form1
             ' One simulation time is read for all vessels, so every element set shares the same
             ' epoch.
             simMJD = OUIPC.QuerySingle("oapi.GetSimMJD")
-            For VesselCount = 0 To Invoke(New Func(Of Integer)(Function() CheckedListBox1.Items.Count)) - 1
+            For Count = 0 To Invoke(New Func(Of Integer)(Function() CheckedListBox1.Items.Count)) - 1
                 'update progress bar
-                Invoke(New MethodInvoker(Sub() ProgressBar1.Value = VesselCount / CheckedListBox1.Items.Count * 100))
-                If Invoke(New Func(Of Boolean)(Function() CheckedListBox1.GetItemChecked(VesselCount) And Not (CheckedListBox1.Items(VesselCount).Contains(".") Or CheckedListBox1.Items(VesselCount).Contains("(") Or CheckedListBox1.Items(VesselCount).Contains(")")))) Then
-                    VesselEle = OUIPC.QuerySingle("oapi.Vessel(" & Invoke(New Func(Of Object)(Function() CheckedListBox1.Items(VesselCount))) & ").GetElements2.Earth." & simMJD & ".1").Split(",")
+                Invoke(New MethodInvoker(Sub() ProgressBar1.Value = Count / CheckedListBox1.Items.Count * 100))
+                If Invoke(New Func(Of Boolean)(Function() CheckedListBox1.GetItemChecked(Count) And Not (CheckedListBox1.Items(Count).Contains(".") Or CheckedListBox1.Items(Count).Contains("(") Or CheckedListBox1.Items(Count).Contains(")")))) Then
+                    VesselEle = OUIPC.QuerySingle("oapi.Vessel(" & Invoke(New Func(Of Object)(Function() CheckedListBox1.Items(Count))) & ").GetElements2.Earth." & simMJD & ".1").Split(",")
                     If 86400 / VesselEle(18) >= 0 And 86400 / VesselEle(18) <= 17 Then
                         d = MJDtoDate(VesselEle(7))
-                        vesselName = Invoke(New Func(Of Object)(Function() CheckedListBox1.Items(VesselCount)))
+                        vesselName = Invoke(New Func(Of Object)(Function() CheckedListBox1.Items(Count)))
                         While vesselName.Length < 24
                             vesselName = vesselName & " " 'pad vesselname out to 24 chars
                         End While
@@ -240,8 +240,8 @@ Public Class Form1
                         ' shift whenever the list changes. The epoch is YYDDD plus the MJD day
                         ' fraction; for example, MJD 51544.25 gives "00001.25000000". Drag terms
                         ' are fixed at zero. Each line ends in its checksum.
-                        OrbEle1 = "1 " & VesselCount.ToString("00000") & "U XX" & VesselCount.ToString("000") & "A   " & (GregCal.GetYear(d) Mod 100).ToString("00") & GregCal.GetDayOfYear(d).ToString("000") & (VesselEle(7) Mod 1).ToString(".00000000") & "  .00000000  00000-0  00000-0 0   00"
-                        OrbEle2 = "2 " & VesselCount.ToString("00000") & " " & Rad2Deg(VesselEle(3)).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(4))).ToString("000.0000") & " " & CalcEcc(VesselEle(10), VesselEle(11)) & " " & Normalize(Rad2Deg(VesselEle(5) - VesselEle(4))).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(12))).ToString("000.0000") & " " & (86400 / VesselEle(18)).ToString("00.00000000") & "00000"
+                        OrbEle1 = "1 " & Count.ToString("00000") & "U XX" & Count.ToString("000") & "A   " & (GregCal.GetYear(d) Mod 100).ToString("00") & GregCal.GetDayOfYear(d).ToString("000") & (VesselEle(7) Mod 1).ToString(".00000000") & "  .00000000  00000-0  00000-0 0   00"
+                        OrbEle2 = "2 " & Count.ToString("00000") & " " & Rad2Deg(VesselEle(3)).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(4))).ToString("000.0000") & " " & CalcEcc(VesselEle(10), VesselEle(11)) & " " & Normalize(Rad2Deg(VesselEle(5) - VesselEle(4))).ToString("000.0000") & " " & Normalize(Rad2Deg(VesselEle(12))).ToString("000.0000") & " " & (86400 / VesselEle(18)).ToString("00.00000000") & "00000"
                         OrbEle1 = OrbEle1 & Checksum(OrbEle1)
                         OrbEle2 = OrbEle2 & Checksum(OrbEle2)
                         ' output to textbox2
